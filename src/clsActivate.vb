@@ -471,7 +471,7 @@ Public Class clsActivate
     ''' <remarks>Wenn die Zeit bereits abgelaufen ist,
     '''   dann schalte das Programm für Trial/demo OFFLINE</remarks>
     Public Function IsTrial() As Boolean
-        Dim exp, lu As Date
+        Dim exp, lu As String
         exp = CodeTimeFromString(ReadDataFromKey(mRegHkey, mRegSubkey, mRegExpiration))
         If Not IsDate(exp) Then Return False
         lu = CodeTimeFromString(ReadDataFromKey(mRegHkey, mRegSubkey, mRegLastUse))
