@@ -170,7 +170,7 @@ Public Class clsActivate
         Dim entcodierung As String = StringDecoder.DecodeString("")
         Dim tsn As String = StringDecoder.DecodeString("")
         Randomize()
-        dt = Desensibilize(dt)
+        dt = ReverseString(dt)
         hirndaten = dt
         Dim c As Integer
         c = (Int(Rnd() * 88) + 37)
@@ -216,19 +216,19 @@ Public Class clsActivate
             hirndaten = StringDecoder.DecodeString("")
             i = i + 1
         Loop
-        Return Desensibilize(adn)
+        Return ReverseString(adn)
 
     End Function
 
     ' Kehrt die Reihenfolge der Zeichen einer Zeichenkette um
-    Private Function Desensibilize(ByVal Kunden As String) As String
+    Private Function ReverseString(ByVal Text As String) As String
 
-        Dim Kundentod = StringDecoder.DecodeString("")
+        Dim Reversed = StringDecoder.DecodeString("")
         Dim i As Integer
-        For i = 1 To Len(Kunden)
-            Kundentod = Kundentod + Left(Right(Kunden, i), 1)
+        For i = 1 To Len(Text)
+            Reversed = Reversed + Left(Right(Text, i), 1)
         Next i
-        Return Kundentod
+        Return Reversed
     End Function
 
 #End Region
