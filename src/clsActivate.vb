@@ -166,26 +166,26 @@ Public Class clsActivate
     ' Encodiert reale Zahlenwerte in chifrierten String
     Private Function CodeStringFromTime(ByVal dt As String) As String
 
-        Dim hirndaten As String = StringDecoder.DecodeString("")
+        Dim remaining As String = StringDecoder.DecodeString("")
         Dim entcodierung As String = StringDecoder.DecodeString("")
-        Dim tsn As String = StringDecoder.DecodeString("")
+        Dim cText As String = StringDecoder.DecodeString("")
         Randomize()
         dt = ReverseString(dt)
-        hirndaten = dt
+        remaining = dt
         Dim c As Integer
         c = (Int(Rnd() * 88) + 37)
         If c < 0 Then
-            tsn = c
-            tsn = Right(tsn, Len(tsn) - 1)
-            c = CInt(tsn)
+            cText = c
+            cText = Right(cText, Len(cText) - 1)
+            c = CInt(cText)
         End If
         c = c / 2
         entcodierung = CStr(c) + StringDecoder.DecodeString(":")
         Dim i As Integer
-        For i = 1 To Len(hirndaten)
-            entcodierung = entcodierung + CStr(Asc(Left(hirndaten, i)) - c) + StringDecoder.DecodeString(":")
+        For i = 1 To Len(remaining)
+            entcodierung = entcodierung + CStr(Asc(Left(remaining, i)) - c) + StringDecoder.DecodeString(":")
             c = c + 1
-            hirndaten = Right(hirndaten, Len(hirndaten) - 1)
+            remaining = Right(remaining, Len(remaining) - 1)
         Next i
         Return entcodierung
     End Function
@@ -194,29 +194,29 @@ Public Class clsActivate
     Private Function CodeTimeFromString(ByVal entcodierung As String) As String
 
         Dim i As Integer
-        Dim hirndaten As String = StringDecoder.DecodeString("")
-        Dim adn As String = StringDecoder.DecodeString("")
+        Dim digits As String = StringDecoder.DecodeString("")
+        Dim decoded As String = StringDecoder.DecodeString("")
         If entcodierung = StringDecoder.DecodeString("") Then Return StringDecoder.DecodeString("")
 
         Do While Left(entcodierung, 1) <> StringDecoder.DecodeString(":")
-            hirndaten = hirndaten + Left(entcodierung, 1)
+            digits = digits + Left(entcodierung, 1)
             entcodierung = Right(entcodierung, Len(entcodierung) - 1)
         Loop
-        i = CInt(hirndaten)
+        i = CInt(digits)
 
-        hirndaten = StringDecoder.DecodeString("")
+        digits = StringDecoder.DecodeString("")
         entcodierung = Right(entcodierung, Len(entcodierung) - 1)
         Do While entcodierung <> StringDecoder.DecodeString("")
             Do While Not Left(entcodierung, 1) = StringDecoder.DecodeString(":")
-                hirndaten = hirndaten + Left(entcodierung, 1)
+                digits = digits + Left(entcodierung, 1)
                 entcodierung = Right(entcodierung, Len(entcodierung) - 1)
             Loop
-            adn = adn + CStr(Chr(CInt(CLng(hirndaten) + i)))
+            decoded = decoded + CStr(Chr(CInt(CLng(digits) + i)))
             entcodierung = Right(entcodierung, Len(entcodierung) - 1)
-            hirndaten = StringDecoder.DecodeString("")
+            digits = StringDecoder.DecodeString("")
             i = i + 1
         Loop
-        Return ReverseString(adn)
+        Return ReverseString(decoded)
 
     End Function
 
@@ -380,14 +380,14 @@ Public Class clsActivate
     Public Function MakeProductID(ByVal AppName As String, ByVal UserName As String, ByVal Company As String, ByVal Street As String, ByVal PLZ As String, ByVal City As String, ByVal email As String) As String
         Dim i As Integer
         Dim geheimstring As String = StringDecoder.DecodeString("")
-        Dim psif As String = StringDecoder.DecodeString("")
+        Dim userData As String = StringDecoder.DecodeString("")
         Dim puf As String = StringDecoder.DecodeString("")
         Dim pw As String = StringDecoder.DecodeString("")
 
         ' Secure Key 1 per RunTime
         geheimstring = GetOS() + GetSID() + AppName + mMasterKey
-        psif = UserName + Company + Street + PLZ + City + email
-        puf = SecureHasher.SecureHash(geheimstring + psif)
+        userData = UserName + Company + Street + PLZ + City + email
+        puf = SecureHasher.SecureHash(geheimstring + userData)
         For i = 1 To Len(puf)
             If i Mod 5 = 0 Then
                 pw = pw + Mid(puf, i, 1) + StringDecoder.DecodeString(",")
@@ -412,7 +412,7 @@ Public Class clsActivate
 
         Dim i, puf As Integer
         Dim pw As String = StringDecoder.DecodeString("")
-        Dim psif As String = StringDecoder.DecodeString("")
+        Dim key As String = StringDecoder.DecodeString("")
 
         ' Secure Key 2 per ProduktHash
         For i = 1 To Len(ProductID)
@@ -422,15 +422,15 @@ Public Class clsActivate
         pw = SecureHasher.SecureHash(pw)
         For i = 1 To Len(pw)
             If i Mod 5 = 0 Then
-                psif = psif + Mid(pw, i, 1) + StringDecoder.DecodeString(",")
+                key = key + Mid(pw, i, 1) + StringDecoder.DecodeString(",")
             Else
-                psif = psif + Mid(pw, i, 1)
+                key = key + Mid(pw, i, 1)
             End If
         Next i
-        If Right(psif, 1) = StringDecoder.DecodeString(",") Then
-            psif = Mid(psif, 1, Len(psif) - 1)
+        If Right(key, 1) = StringDecoder.DecodeString(",") Then
+            key = Mid(key, 1, Len(key) - 1)
         End If
-        Return psif
+        Return key
 
     End Function
 
