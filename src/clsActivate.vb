@@ -57,7 +57,6 @@ Public Class clsActivate
 
         Dim RootKey As RegistryKey
         Dim RegKey As RegistryKey
-        Dim ehmm As String = StringDecoder.DecodeString("")
 
         Try
             ' Ermittle Hauptschlüssel
@@ -94,7 +93,6 @@ Public Class clsActivate
 
         Dim RootKey As RegistryKey
         Dim RegKey As RegistryKey
-        Dim ehmm As String = StringDecoder.DecodeString("")
 
         Try
             ' Ermittle Hauptschlüssel
@@ -211,7 +209,7 @@ Public Class clsActivate
                 digits = digits + Left(entcodierung, 1)
                 entcodierung = Right(entcodierung, Len(entcodierung) - 1)
             Loop
-            decoded = decoded + CStr(Chr(CInt(CLng(digits) + i)))
+            decoded = decoded + Chr(CInt(CLng(digits) + i))
             entcodierung = Right(entcodierung, Len(entcodierung) - 1)
             digits = StringDecoder.DecodeString("")
             i = i + 1
@@ -503,7 +501,7 @@ Public Class clsActivate
     ''' <remarks>Beschreibung: Setzen
     ''' Setzt das letzte Benutzungsdatum auf NOW</remarks>
     Public Sub SetLastUse()
-        WriteDataToKey(mRegHkey, mRegSubkey, mRegLastUse, CodeStringFromTime(CStr(Now.ToString)))
+        WriteDataToKey(mRegHkey, mRegSubkey, mRegLastUse, CodeStringFromTime(Now.ToString))
     End Sub
 
     ''' <summary>
